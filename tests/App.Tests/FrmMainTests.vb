@@ -75,9 +75,7 @@ Public Class FrmMainTests
             d.Form.chkAge.Checked = True
             Dim bad As TextBox = CType(d.Form.grpMain.Controls(box), TextBox)
             bad.Text = If(box.StartsWith("txtAge"), "-1", " ")
-            d.Form.btnStart.PerformClick()
-            Assert.True(d.WaitFor(Function() d.Messages.Count > 0))
-            Assert.StartsWith(warning, d.Messages(0))
+            Assert.StartsWith(warning, d.Run())
             Assert.Same(bad, d.Form.ActiveControl)
             Assert.True(d.Form.btnStart.Enabled)
             Assert.True(File.Exists(f))
