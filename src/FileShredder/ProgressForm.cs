@@ -127,6 +127,7 @@ private volatile int progress;
     // If a directory cannot be listed, it and its remaining contents are left in place.
     ary=Directory.GetFiles(file);
    } catch(IOException){ return; }
+   catch(UnauthorizedAccessException){ return; }
    // Contents are handled first because Directory.Delete below only removes an empty directory.
    foreach(string f in ary){
      this.StartFileShred(f);
@@ -134,6 +135,7 @@ private volatile int progress;
    try {
     ary=Directory.GetDirectories(file);
    } catch(IOException){ return; }
+   catch(UnauthorizedAccessException){ return; }
    foreach(string f in ary){
      this.StartFileShred(f);
    }

@@ -70,10 +70,11 @@ private static void ShreddingPass(FileStream stream,
             stream=new FileStream(filePath,FileMode.Open,
                                  FileAccess.Write,FileShare.None,4096,
                                  FileOptions.WriteThrough|FileOptions.DeleteOnClose)){
-        var rng=new RNGCryptoServiceProvider();
-        // Five passes of three writes each mean every byte is overwritten 15 times.
-        for(int pass=0;pass<5;pass++){
-          ShreddingPass(stream,rng);
+        using(var rng=new RNGCryptoServiceProvider()){
+          // Five passes of three writes each mean every byte is overwritten 15 times.
+          for(int pass=0;pass<5;pass++){
+            ShreddingPass(stream,rng);
+          }
         }
       }
     }

@@ -4,6 +4,7 @@ using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Runtime.InteropServices;
 using System.Threading;
 using System.Windows.Forms;
 using FileShredder;
@@ -25,6 +26,7 @@ public class ShredderTests : IDisposable {
  private readonly List<string> messages=new List<string>();
  private readonly System.Windows.Forms.Timer answerer=new System.Windows.Forms.Timer{Interval=50};
  private DialogResult answer=DialogResult.No;
+ private DateTime started;
 
  public ShredderTests(){
   Directory.CreateDirectory(dir);
@@ -36,9 +38,12 @@ public class ShredderTests : IDisposable {
      this.messages.Add((string)text.GetValue(f));
      f.DialogResult=this.answer;
     }
+    // A progress dialog whose worker never ends is closed, so the test fails instead of hanging.
+    if(f is ProgressForm && DateTime.Now>this.started.AddSeconds(60)){ f.Close(); }
    }
   };
   this.answerer.Start();
+  this.started=DateTime.Now;
  }
 
  public void Dispose(){
@@ -63,21 +68,60 @@ public class ShredderTests : IDisposable {
   return condition();
  }
 
- [Fact]
- public void DroppedFilesAndFoldersAreConfirmedAndShredded(){
+ /// <summary>Turns on or off this thread's right to read and write any file, so that a folder's
+ /// own rights hold for root too. Threads that it starts take the same setting.</summary>
+ private static void OverrideRights(bool on){
+  var header=new CapHeader{Version=0x20080522};
+  var data=new CapData[2];
+  capget(ref header,data);
+  // Bits 1 and 2 are CAP_DAC_OVERRIDE and CAP_DAC_READ_SEARCH.
+  data[0].Effective=on ? data[0].Effective|6u : data[0].Effective&~6u;
+  capset(ref header,data);
+ }
+
+ [StructLayout(LayoutKind.Sequential)]
+ private struct CapHeader { public uint Version; public int Pid; }
+ [StructLayout(LayoutKind.Sequential)]
+ private struct CapData { public uint Effective,Permitted,Inheritable; }
+ [DllImport("libc")]
+ private static extern int capget(ref CapHeader header,[In,Out] CapData[] data);
+ [DllImport("libc")]
+ private static extern int capset(ref CapHeader header,CapData[] data);
+
+ [Theory]
+ [InlineData(false)]
+ [InlineData(true)]
+ public void DroppedFilesAndFoldersAreConfirmedAndShredded(bool lockedSubfolder){
   string a=MakeFile("a.txt"),keep=MakeFile("keep.txt");
   MakeFile("folder/inner/b.txt");
   string folder=Path.Combine(dir,"folder");
+  if(lockedSubfolder){
+   // A subfolder that cannot be listed stays, with the folder that holds it.
+   MakeFile("folder/locked/c.txt");
+   Process.Start("chmod","000 "+Path.Combine(folder,"locked")).WaitForExit();
+  }
   this.answer=DialogResult.Yes;
   using(var form=new DropForm()){
    form.Show();
-   form.Drop(a,folder,Path.Combine(dir,"missing"));
-   Assert.True(WaitFor(()=>this.messages.Count>0 && Application.OpenForms.Count==1));
+   OverrideRights(false);
+   try {
+    form.Drop(folder,a,Path.Combine(dir,"missing"));
+    Assert.True(WaitFor(()=>this.messages.Count>0 && Application.OpenForms.Count==1));
+   } finally {
+    OverrideRights(true);
+   }
   }
   string nl=Environment.NewLine;
-  Assert.Equal(new[]{"Are you sure you want to delete the following?"+nl+nl+a+nl+folder+nl},
+  Assert.Equal(new[]{"Are you sure you want to delete the following?"+nl+nl+folder+nl+a+nl},
                this.messages);
-  Assert.Equal(new[]{keep},Directory.GetFileSystemEntries(dir));
+  Assert.True(File.Exists(keep));
+  string[] left=Directory.GetFileSystemEntries(dir).Where(p=>p!=keep).ToArray();
+  if(lockedSubfolder){
+   Assert.Equal(new[]{"locked"},
+                Directory.GetFileSystemEntries(Assert.Single(left)).Select(Path.GetFileName));
+  } else {
+   Assert.Empty(left);
+  }
  }
 
  [Theory]
