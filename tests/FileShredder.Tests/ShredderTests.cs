@@ -26,7 +26,7 @@ public class ShredderTests : IDisposable {
  private readonly List<string> messages=new List<string>();
  private readonly System.Windows.Forms.Timer answerer=new System.Windows.Forms.Timer{Interval=50};
  private DialogResult answer=DialogResult.No;
- private DateTime started;
+ private readonly DateTime started=DateTime.Now;
 
  public ShredderTests(){
   Directory.CreateDirectory(dir);
@@ -43,7 +43,6 @@ public class ShredderTests : IDisposable {
    }
   };
   this.answerer.Start();
-  this.started=DateTime.Now;
  }
 
  public void Dispose(){
