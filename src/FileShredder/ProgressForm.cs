@@ -15,12 +15,10 @@ public class ProgressForm : Form {
    /// deleted.</summary>
    /// <value>A value indicating the file currently being deleted.</value>
 public string CurrentFile { get {
-      string ret;
       // The worker thread sets this value and the UI timer reads it, so both sides take the lock.
       lock(this.currentFileLock){
-        ret=this.currentFile;
+        return this.currentFile;
       }
-      return ret;
     }
     set {
       lock(this.currentFileLock){

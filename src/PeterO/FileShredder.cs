@@ -22,7 +22,7 @@ private static void ShreddingPass(FileStream stream,
        while(len>0){
          // Only the final chunk can be shorter. A 10000-byte file is handled as chunks of 4096,
          // 4096 and 1808 bytes.
-         int numbytes=(int)Math.Min((long)4096,len);
+         int numbytes=(int)Math.Min(4096,len);
          // Both rewrites seek back here, so all three writes cover the same bytes.
          long origStreamPos=stream.Position;
                 // fill the buffer with random bytes
@@ -107,8 +107,7 @@ public class MainForm : Form {
  {
   // Only stores the dropped paths. The timer picks them up, so the drop handler returns before any
   // modal dialog is shown.
-  string[] d=e.Data.GetData(DataFormats.FileDrop) as string[];
-  this.data=d;
+  this.data=e.Data.GetData(DataFormats.FileDrop) as string[];
  }
 
  /// <summary>Handles the drag enter event.</summary>
