@@ -26,10 +26,10 @@ public string CurrentFile { get {
       }
     }
   }
- /// <summary>The _current file that is being deleted.</summary>
+ /// <summary>The current file that is being deleted.</summary>
  private string currentFile=String.Empty;
 
- /// <summary>The lock for _currentFile.</summary>
+ /// <summary>The lock for currentFile.</summary>
  private object currentFileLock=new object();
 
  /// <summary>An object used for generating pseudorandom numbers.</summary>
@@ -41,7 +41,7 @@ private string[] files;
  private volatile bool done;
  /// <summary>Gets the fraction of files deleted so far, as a number
  /// from 0 to 10000 where 10000 is 100 percent complete.
- /// <para>This variable is modified by the _shredder thread, but
+ /// <para>This variable is modified by the shredder thread, but
  /// only to be read outside that thread.</para> </summary>
 private volatile int progress;
  /// <summary>The components container.</summary>
@@ -52,7 +52,7 @@ private volatile int progress;
  private ProgressBar progressBar;
  /// <summary>The timer which is used to update the progress bar.</summary>
  private Timer timer1;
- /// <summary>The _file being deleted label.</summary>
+ /// <summary>The file being deleted label.</summary>
  private Label fileBeingDeleted;
  /// <summary>The "now deleting" label.</summary>
  private Label label1;
@@ -147,7 +147,7 @@ private volatile int progress;
   }
  }
 
- /// <summary>Deletes all of the files in the _file array.
+ /// <summary>Deletes all of the files in the files array.
  /// This method is meant to be executed in a thread.</summary>
  private void ShredderThread(){
     // Cancellation is checked only after a whole top-level item is done, so a large folder is
