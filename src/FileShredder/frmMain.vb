@@ -583,7 +583,7 @@ Public Class frmMain
 
 #Region "Age Day Text Edit - Numeric Only"
 
-    Private Sub txtAge_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAgeDays.KeyPress
+    Private Sub txtAgeDays_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAgeDays.KeyPress
         ' Only backspace (8) and the digits 0–9 (48–57) get through; every other key is swallowed.
         If Not Asc(e.KeyChar) = 8 And (Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57) Then
             e.Handled = True
