@@ -486,8 +486,8 @@ Public Class frmMain
         Dim sInputFolder As String = ""
         Dim sFileWildcard As String = ""
         Dim bSubfolders As Boolean = True
-        Dim nAge As String = ""
-        Dim nAgeMin As String = ""
+        Dim sAge As String = ""
+        Dim sAgeMin As String = ""
 
         ' *** Read Command Line Arguments ***
         With My.Application.CommandLineArgs
@@ -511,12 +511,12 @@ Public Class frmMain
 
             If .Contains(FILEAGE_CMDLINEARG) Then
                 If .IndexOf(FILEAGE_CMDLINEARG) + 1 < .Count Then _
-                    nAge = .Item(.IndexOf(FILEAGE_CMDLINEARG) + 1)
+                    sAge = .Item(.IndexOf(FILEAGE_CMDLINEARG) + 1)
             End If
 
             If .Contains(FILEAGEMIN_CMDLINEARG) Then
                 If .IndexOf(FILEAGEMIN_CMDLINEARG) + 1 < .Count Then _
-                    nAgeMin = .Item(.IndexOf(FILEAGEMIN_CMDLINEARG) + 1)
+                    sAgeMin = .Item(.IndexOf(FILEAGEMIN_CMDLINEARG) + 1)
             End If
 
             silentMode = .Contains(SILENT_CMDLINEARG)
@@ -538,16 +538,16 @@ Public Class frmMain
         With txtAgeDays
             ' IsNumeric also accepts signed or decimal text here; checking either age value ticks
             ' the age box.
-            If Not nAge = "" And IsNumeric(nAge) Then
+            If Not sAge = "" And IsNumeric(sAge) Then
                 chkAge.Checked = True
-                .Text = nAge
+                .Text = sAge
             End If
         End With
 
         With txtAgeMinutes
-            If Not nAgeMin = "" And IsNumeric(nAgeMin) Then
+            If Not sAgeMin = "" And IsNumeric(sAgeMin) Then
                 chkAge.Checked = True
-                .Text = nAgeMin
+                .Text = sAgeMin
             End If
         End With
 
